@@ -1,0 +1,34 @@
+#!/usr/bin/env bash
+# Stand-in for the client installer: writes the registry values the tools read (Mono keeps
+# HKLM in files under MONO_REGISTRY_PATH), lays a sample install folder, then starts a tool.
+# Usage: bash stubs/start.sh [settings|minicopy]    EPAP_INSTALL_MEDIA=K makes a client-user install.
+# All of it lives in .run/ (not tracked); delete .run/ to start over from the samples.
+set -eu
+stubs=$(cd "$(dirname "$0")" && pwd)
+root=$(dirname "$stubs")
+run="$root/.run"
+install="$run/install/"
+export MONO_REGISTRY_PATH="$run/registry" MONO_IOMAP=all
+
+# reg_key KEYPATH NAME VALUE [NAME VALUE ...]: writes the key's string values in Mono's file
+# registry (key folders are lower-cased), replacing what it held.
+reg_key() {
+  local dir="$MONO_REGISTRY_PATH/LocalMachine/$(echo "$1" | tr 'A-Z\\' 'a-z/')"
+  shift
+  mkdir -p "$dir"
+  { echo '<values>'
+    while [ $# -ge 2 ]; do echo "<value name=\"$1\" type=\"string\">$2</value>"; shift 2; done
+    echo '</values>'; } > "$dir/values.xml"
+}
+
+mkdir -p "$install"
+for f in ePAPRS.rdp ePapTSC.rdp; do [ -f "$install$f" ] || cp "$stubs/$f" "$install"; done
+reg_key 'SOFTWARE\JalnorexSoftware\ePAPR\InstallInfo' InstallPosition "$install" InstallMedia "${EPAP_INSTALL_MEDIA:-}"
+
+case "${1:-settings}" in
+  settings)
+    dotnet build "$root/001_ePAPRSConnectionSettingTool/src" -v q -nologo
+    exe="$root/001_ePAPRSConnectionSettingTool/src/bin/Debug/net48/ePAPRSConnectionSettingTool.exe" ;;
+  *) echo "usage: bash stubs/start.sh [settings|minicopy]" >&2; exit 2 ;;
+esac
+if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono "$exe"; else exec mono "$exe"; fi
