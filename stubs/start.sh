@@ -2,6 +2,7 @@
 # Stand-in for the client installer: writes the registry values the tools read (Mono keeps
 # HKLM in files under MONO_REGISTRY_PATH), lays a sample install folder, then starts a tool.
 # Usage: bash stubs/start.sh [settings|minicopy]    EPAP_INSTALL_MEDIA=K makes a client-user install.
+# minicopy also lays the MINICOPY.EXE and MiniCopyExecute.exe stand-ins and makes ~/Desktop.
 # All of it lives in .run/ (not tracked); delete .run/ to start over from the samples.
 set -eu
 stubs=$(cd "$(dirname "$0")" && pwd)
@@ -29,6 +30,15 @@ case "${1:-settings}" in
   settings)
     dotnet build "$root/001_ePAPRSConnectionSettingTool/src" -v q -nologo
     exe="$root/001_ePAPRSConnectionSettingTool/src/bin/Debug/net48/ePAPRSConnectionSettingTool.exe" ;;
+  minicopy)
+    dotnet build "$root/002_MiniCopyControlTool/src" -v q -nologo
+    dotnet build "$stubs/MiniCopyStandIn" -v q -nologo
+    bin="$root/002_MiniCopyControlTool/src/bin/Debug/net48"
+    exe="$bin/MiniCopyControlTool.exe"
+    reg_key 'SOFTWARE\JalnorexSoftware\InstallInfo' InstallPosition "$install"
+    mkdir -p "${install}ePAP/Tools/MiniCopy" "$HOME/Desktop"
+    cp "$stubs/MiniCopyStandIn/bin/Debug/net48/MiniCopyStandIn.exe" "${install}ePAP/Tools/MiniCopy/MINICOPY.EXE"
+    cp "$stubs/MiniCopyStandIn/bin/Debug/net48/MiniCopyStandIn.exe" "$bin/MiniCopyExecute.exe" ;;
   *) echo "usage: bash stubs/start.sh [settings|minicopy]" >&2; exit 2 ;;
 esac
 if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a mono "$exe"; else exec mono "$exe"; fi
