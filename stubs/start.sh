@@ -2,6 +2,7 @@
 # Stand-in for the client installer: writes the registry values the tools read (Mono keeps
 # HKLM in files under MONO_REGISTRY_PATH), lays a sample install folder, then starts a tool.
 # Usage: bash stubs/start.sh [settings|minicopy]    EPAP_INSTALL_MEDIA=K makes a client-user install.
+# settings also starts the SQL Server stand-in on 127.0.0.1 (EPAP_SQL_FILE picks its SQL file).
 # minicopy also lays the MINICOPY.EXE and MiniCopyExecute.exe stand-ins and makes ~/Desktop.
 # All of it lives in .run/ (not tracked); delete .run/ to start over from the samples.
 set -eu
@@ -29,6 +30,15 @@ reg_key 'SOFTWARE\JalnorexSoftware\ePAPR\InstallInfo' InstallPosition "$install"
 case "${1:-settings}" in
   settings)
     dotnet build "$root/001_ePAPRSConnectionSettingTool/src" -v q -nologo
+    # The SQL Server stand-in (PAP05 on 127.0.0.1), unless it already runs.
+    if ! { [ -f "$run/sqlserver.pid" ] && kill -0 "$(cat "$run/sqlserver.pid")" 2>/dev/null; }; then
+      dotnet build "$stubs/SqlServerStandIn" -v q -nologo
+      : > "$run/sqlserver.log"
+      nohup mono "$stubs/SqlServerStandIn/bin/Debug/net48/SqlServerStandIn.exe" \
+        "${EPAP_SQL_FILE:-$stubs/PAP05DB.sql}" >> "$run/sqlserver.log" 2>&1 &
+      echo $! > "$run/sqlserver.pid"
+      for _ in $(seq 50); do grep -q 'PAP05 on' "$run/sqlserver.log" && break; sleep 0.2; done
+    fi
     exe="$root/001_ePAPRSConnectionSettingTool/src/bin/Debug/net48/ePAPRSConnectionSettingTool.exe" ;;
   minicopy)
     dotnet build "$root/002_MiniCopyControlTool/src" -v q -nologo

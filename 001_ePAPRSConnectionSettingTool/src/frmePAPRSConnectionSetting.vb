@@ -182,7 +182,7 @@ Public Class frmePAPRSConnectionSetting
         '▼　データ取得
         Dim FwkSystemInfo As New FwkSystemInfoDac
         Dim FwkSystemInfoDt As DataTable
-        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Essam00", SqlCnnection, Nothing, 0)
+        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", SqlCnnection, Nothing, 0)
 
         'システム情報マスタが取得できない場合
         Dim Kubun As String = "0"
@@ -404,7 +404,7 @@ Public Class frmePAPRSConnectionSetting
         '▼　データ取得
         Dim FwkSystemInfo As New FwkSystemInfoDac
         Dim FwkSystemInfoDt As DataTable
-        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Essam00", SqlCnnection, Nothing, 0)
+        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", SqlCnnection, Nothing, 0)
         'システム情報マスタが取得できない場合
         Dim Kubun As String = "0"
         Try

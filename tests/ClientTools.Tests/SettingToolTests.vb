@@ -1,6 +1,7 @@
 Imports ePAPRSConnectionSettingTool
 
 ''' <summary>The settings tool's jobs, through frmePAPRSConnectionSetting as the program opens it.</summary>
+<Collection("PAP05 servers")>
 Public Class SettingToolTests
     Implements IDisposable
 
@@ -144,6 +145,32 @@ Public Class SettingToolTests
         Address.Text = "127.0.0.7"
         Assert.Single(Click("btnOK", DialogResult.No))
         Assert.Equal(before, File.ReadAllBytes(install & "ePapTSC.rdp"))
+    End Sub
+
+    <Theory>
+    <InlineData("127.0.0.1", "サーバに接続できました。")>
+    <InlineData("127.0.0.2", "e-PAPリモートステーション用のサーバではありません。")>
+    <InlineData("127.0.0.3", "サーバに接続できませんでした。")>
+    <InlineData("", "接続先サーバのIPアドレスに記載がありません。")>
+    <InlineData("127.0.0", "接続先サーバのIPアドレスの記載が正しくありません。")>
+    Public Sub TheConnectionTestReportsWhatTheAddressHolds(text As String, message As String)
+        WriteRdp("ePapTSC.rdp", 1, "127.0.0.9")
+        Open()
+        Click("btnOption")
+        Address.Text = text
+        Assert.Equal({message}, Click("btnConnectionTest"))
+    End Sub
+
+    <Fact>
+    Public Sub OkWithAPassingServerSavesWithoutAsking()
+        WriteRdp("ePAPRS.rdp", 1, "127.0.0.8")
+        WriteRdp("ePapTSC.rdp", 1, "127.0.0.9")
+        Open()
+        Address.Text = "127.0.0.1"
+        Assert.StartsWith("処理が完了しました。", Assert.Single(Click("btnOK", DialogResult.OK)))
+        For Each name In {"ePAPRS.rdp", "ePapTSC.rdp"}
+            Assert.Contains("full address:s:127.0.0.1", File.ReadAllLines(install & name, Text.Encoding.Unicode))
+        Next
     End Sub
 
     <Theory>
