@@ -11,6 +11,8 @@ root=$(dirname "$stubs")
 run="$root/.run"
 install="$run/install/"
 export MONO_REGISTRY_PATH="$run/registry" MONO_IOMAP=all
+# The network that the server search (検索) walks, for the WinNT directory stand-in.
+export EPAP_WINNT_DIRECTORY="${EPAP_WINNT_DIRECTORY:-$stubs/network.txt}"
 
 # reg_key KEYPATH NAME VALUE [NAME VALUE ...]: writes the key's string values in Mono's file
 # registry (key folders are lower-cased), replacing what it held.

@@ -53,7 +53,9 @@ Public Class frmServerSelect
         Me.Enabled = False
     End Sub
 
-    Private Sub frmServerSelect_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    ' Shown as well: Mono never activates a modal form that Load disabled, so there the search
+    ' starts when the form is first shown.
+    Private Sub frmServerSelect_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
 
         ' Activated fires again whenever the form regains focus, including the Activate call at
         ' the end of the search; this flag makes the search start only once.
@@ -202,6 +204,8 @@ Public Class frmServerSelect
 
     Private Sub myProgress_cancel() Handles myProgress.cancel
         bgWorker.CancelAsync()
+        ' Mono ignores Close on a disabled form, and the form is disabled while the search runs.
+        Me.Enabled = True
         Me.Close()
     End Sub
 

@@ -47,11 +47,17 @@ Friend Module FormDriver
         Dim pending As New Queue(Of DialogResult)(answers)
         Dim textField = GetType(MessageBox).GetNestedType("MessageBoxForm", Reflection.BindingFlags.NonPublic) _
                             .GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        ' Past this, dialogs still open are cancelled, so that a broken job fails its test and does
+        ' not hang the run.
+        Dim deadline = DateTime.Now.AddSeconds(60)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick,
                 Sub()
                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.GetType() Is textField.DeclaringType Then
+                        If DateTime.Now > deadline AndAlso f.Modal Then
+                            f.Enabled = True
+                            f.DialogResult = DialogResult.Cancel
+                        ElseIf f.GetType() Is textField.DeclaringType Then
                             texts.Add(CStr(textField.GetValue(f)))
                             f.DialogResult = If(pending.Count > 0, pending.Dequeue(), DialogResult.OK)
                         ElseIf onForm IsNot Nothing AndAlso f.Visible Then

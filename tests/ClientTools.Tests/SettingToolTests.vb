@@ -162,6 +162,52 @@ Public Class SettingToolTests
     End Sub
 
     <Fact>
+    Public Sub TheSearchListsTheRemoteStationServersAndOkHandsTheAddressBack()
+        WriteRdp("ePapTSC.rdp", 1, "127.0.0.9")
+        Dim network = NewFolder("network") & "network.txt"
+        File.WriteAllLines(network, {"# test network", "WORKGROUP: localhost 127.0.0.3 127.0.0.2", "OTHER:"})
+        Environment.SetEnvironmentVariable("EPAP_WINNT_DIRECTORY", network)
+        Open()
+        Click("btnOption")
+        Dim listed As New List(Of String)
+        Dim texts = Answering(
+            Sub(shown)
+                Dim grid = TryCast(shown.Controls.Find("grdServerList", True).FirstOrDefault(), DataGridView)
+                If grid Is Nothing OrElse Not shown.Enabled OrElse listed.Count > 0 Then Return
+                For Each row As DataGridViewRow In grid.Rows
+                    listed.Add(row.Cells(0).Value & " " & row.Cells(1).Value)
+                Next
+                Find(Of Button)(shown, "btnOK").PerformClick()
+            End Sub,
+            Sub() Find(Of Button)(form, "btnKensaku").PerformClick())
+        Assert.Empty(texts)
+        Assert.Equal({"localhost 127.0.0.1"}, listed)
+        Assert.Equal("127.0.0.1", Address.Text)
+        Assert.True(form.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub TheProgressCancelEndsTheSearchAndLeavesTheAddress()
+        WriteRdp("ePapTSC.rdp", 1, "127.0.0.9")
+        Dim network = NewFolder("network") & "network.txt"
+        File.WriteAllLines(network, {"WORKGROUP: 127.0.0.4 localhost"})
+        Environment.SetEnvironmentVariable("EPAP_WINNT_DIRECTORY", network)
+        Open()
+        Click("btnOption")
+        Dim started = DateTime.Now
+        Answering(
+            Sub(shown)
+                If shown.Name = "frmProgress" Then Find(Of Button)(shown, "btnCancel").PerformClick()
+                ' Should the dialog outlive the search, close it, so that the test fails and does not hang.
+                If shown.Name = "frmServerSelect" AndAlso shown.Enabled Then Find(Of Button)(shown, "btnCancel").PerformClick()
+            End Sub,
+            Sub() Find(Of Button)(form, "btnKensaku").PerformClick())
+        ' 127.0.0.4 has no server: the search would take the whole connect timeout.
+        Assert.True(DateTime.Now - started < TimeSpan.FromSeconds(10))
+        Assert.Equal("127.0.0.9", Address.Text)
+    End Sub
+
+    <Fact>
     Public Sub OkWithAPassingServerSavesWithoutAsking()
         WriteRdp("ePAPRS.rdp", 1, "127.0.0.8")
         WriteRdp("ePapTSC.rdp", 1, "127.0.0.9")
