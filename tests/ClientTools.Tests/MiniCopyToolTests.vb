@@ -85,6 +85,47 @@ Public Class MiniCopyToolTests
         Assert.False(File.Exists(shortcut))
     End Sub
 
+    ''' <summary>Presses "MiniCopy をすぐに起動" and returns the messages it showed.</summary>
+    Private Function PressStart() As List(Of String)
+        Return Answering(Sub() Find(Of Button)(form, "btnExecMiniCopy").PerformClick())
+    End Function
+
+    ''' <summary>The processes that run this test's MINICOPY.EXE.</summary>
+    Private Function Running() As List(Of Integer)
+        Dim found As New List(Of Integer)
+        For Each folder In Directory.GetDirectories("/proc")
+            Try
+                If File.ReadAllText(folder & "/cmdline").Contains(install) Then found.Add(Integer.Parse(Path.GetFileName(folder)))
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is FormatException
+            End Try
+        Next
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub TheButtonStartsMiniCopyOnce()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiniCopyStandIn.exe"), install & "ePAP/Tools/MiniCopy/MINICOPY.EXE", True)
+        Open()
+        Try
+            Assert.Equal({"MiniCopy が起動しました。"}, PressStart())
+            WaitFor(Function() Running().Count > 0, 10)
+            Dim first = Assert.Single(Running())
+            Assert.Equal({"MiniCopy はすでに起動しています。"}, PressStart())
+            Assert.Equal({first}, Running())
+        Finally
+            For Each id In Running()
+                Process.GetProcessById(id).Kill()
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WithoutMiniCopyTheButtonSaysItCannotStart()
+        File.Delete(install & "ePAP/Tools/MiniCopy/MINICOPY.EXE")
+        Open()
+        Assert.Equal({"MiniCopy の起動ができませんでした。"}, PressStart())
+    End Sub
+
     <Fact>
     Public Sub WithoutTheCentreKeyMiniCopyIsFoundUnderTheRemoteStationInstall()
         SetRegistry("InstallInfo", Nothing)
