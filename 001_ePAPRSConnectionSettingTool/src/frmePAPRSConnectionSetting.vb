@@ -364,6 +364,8 @@ Public Class frmePAPRSConnectionSetting
             ' OK ends the tool; Cancel leaves the form open for further changes.
             If MsgBox("処理が完了しました。クライアント接続設定を終了しますか？", MsgBoxStyle.OkCancel, "e-PAPリモートステーション　クライアント接続設定") = MsgBoxResult.Ok Then
                 '▼　＜クライアント接続設定実行＞を閉じる
+                ' Mono ignores Close on a disabled form, and the form is disabled while OK runs.
+                Me.Enabled = True
                 Me.Close()
             End If
 

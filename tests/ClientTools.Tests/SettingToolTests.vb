@@ -125,6 +125,8 @@ Public Class SettingToolTests
         Assert.Equal(2, texts.Count)
         Assert.Contains("接続先サーバは127.0.0.7です。", texts(0))
         Assert.StartsWith("処理が完了しました。", texts(1))
+        WaitFor(Function() form.IsDisposed OrElse Not form.Visible, 5)
+        Assert.True(form.IsDisposed OrElse Not form.Visible)
         For Each name In {"ePAPRS.rdp", "ePapTSC.rdp"}
             Dim lines = File.ReadAllLines(install & name, Text.Encoding.Unicode)
             Assert.Contains("full address:s:127.0.0.7", lines)
