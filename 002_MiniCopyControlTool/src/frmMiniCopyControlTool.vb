@@ -200,14 +200,14 @@ Public Class frmMiniCopyControlTool
         Finally
 
             ' リソースの解放
-            If objIWshShortcut IsNot Nothing Then
+            If objIWshShortcut IsNot Nothing AndAlso Marshal.IsComObject(objIWshShortcut) Then
                 ' The shortcut is released before the shell that created it.
                 Marshal.ReleaseComObject(objIWshShortcut)
                 objIWshShortcut = Nothing
             End If
 
             ' リソースの解放
-            If objIWshShell IsNot Nothing Then
+            If objIWshShell IsNot Nothing AndAlso Marshal.IsComObject(objIWshShell) Then
                 Marshal.ReleaseComObject(objIWshShell)
                 objIWshShell = Nothing
             End If

@@ -54,7 +54,7 @@ Public Class MiniCopyToolTests
     Public Sub ClosingWithTheBoxOnCreatesTheShortcut()
         Open()
         Box.Checked = True
-        Close()
+        Assert.Empty(Close())
         Dim lines = File.ReadAllLines(shortcut)
         Assert.Contains("TargetPath=" & launcher, lines)
         Assert.Contains("IconLocation=" & install & "ePAP\Tools\MiniCopy\MINICOPY.EXE,0", lines)
