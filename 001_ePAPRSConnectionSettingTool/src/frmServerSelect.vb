@@ -96,9 +96,13 @@ Public Class frmServerSelect
                             Case "Computer"
                                 ary1.Add(navComputer.Name)
                         End Select
+                        navComputer.Dispose()
                     Next
+                    Domain.Dispose()
             End Select
+            navDomain.Dispose()
         Next
+        AD.Dispose()
 
         ' The total travels in UserState, which ProgressChanged takes as the bar maximum; with
         ' zero computers it is read as a step report instead.
@@ -107,6 +111,10 @@ Public Class frmServerSelect
         Dim count As Integer = 0
 
         For Each item As String In ary1
+            ' A cancelled search stops before the next computer.
+            If bgWorker.CancellationPending Then
+                Exit For
+            End If
             Try
                 Dim con As SqlConnection = Connection.Create(item)
                 Dim ShukeiLogTbl As New FwkSystemInfoDac
@@ -133,6 +141,7 @@ Public Class frmServerSelect
                 bgWorker.ReportProgress(count, 0)
             End Try
         Next
+        e.Cancel = bgWorker.CancellationPending
 
     End Sub
 
@@ -153,6 +162,11 @@ Public Class frmServerSelect
 
     Private Sub bgWorker_RunWorkerCompleted(ByVal sender As Object, _
        ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorker.RunWorkerCompleted
+
+        ' After a cancel the form is closed already.
+        If e.Cancelled Then
+            Return
+        End If
 
         '接続先テーブルの作成
         ServerTable = New DataTable("RemoteServerTable")
@@ -204,6 +218,7 @@ Public Class frmServerSelect
 
     Private Sub myProgress_cancel() Handles myProgress.cancel
         bgWorker.CancelAsync()
+        myProgress.Close()
         ' Mono ignores Close on a disabled form, and the form is disabled while the search runs.
         Me.Enabled = True
         Me.Close()

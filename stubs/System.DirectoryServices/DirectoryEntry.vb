@@ -8,6 +8,8 @@ Imports System.Runtime.InteropServices
 Namespace System.DirectoryServices
 
     Public Class DirectoryEntry
+        Inherits ComponentModel.Component
+
         Private m_Name As String = ""
         Private m_SchemaClassName As String = ""
 
