@@ -12,7 +12,7 @@ Public Class frmePAPRSConnectionSetting
     '********************************************************************************/
     Dim IconFlg As Boolean = False
     ''' <summary>
-    ''' These flags are set in Load from file existence and decide which files RDPChekc and
+    ''' These flags are set in Load from file existence and decide which files RDPCheck and
     ''' RDPChange touch.
     ''' </summary>
     Dim RemoteAppFlg As Boolean = False
@@ -52,11 +52,11 @@ Public Class frmePAPRSConnectionSetting
         If RemoteAppFlg = True Then
             ' When both files exist, the second read overwrites Ret and the address in the text
             ' box, so ePapTSC.rdp decides what is shown.
-            Ret = RDPChekc(RDPPath & "ePAPRS.rdp")
+            Ret = RDPCheck(RDPPath & "ePAPRS.rdp")
         End If
         'RDPファイル解析（RDPファイル）
         If RDPFlg = True Then
-            Ret = RDPChekc(RDPPath & "ePapTSC.rdp")
+            Ret = RDPCheck(RDPPath & "ePapTSC.rdp")
         End If
 
         '　＜回線速度＞
@@ -174,15 +174,15 @@ Public Class frmePAPRSConnectionSetting
         End If
 
         'サーバに接続できるかどうか確認
-        Dim SqlCnnection As System.Data.SqlClient.SqlConnection
+        Dim ServerConnection As System.Data.SqlClient.SqlConnection
 
         '▼　データベース接続（Create）
-        SqlCnnection = Connection.Create(txtServerIPAddress.Text)
+        ServerConnection = Connection.Create(txtServerIPAddress.Text)
 
         '▼　データ取得
         Dim FwkSystemInfo As New FwkSystemInfoDac
         Dim FwkSystemInfoDt As DataTable
-        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", SqlCnnection, Nothing, 0)
+        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", ServerConnection, Nothing, 0)
 
         'システム情報マスタが取得できない場合
         Dim Kubun As String = "0"
@@ -281,7 +281,7 @@ Public Class frmePAPRSConnectionSetting
                 ' For client users, the first three octets of the entered address are compared
                 ' with every IPv4 address of the PC's up interfaces; a match refuses the save.
                 Dim TargetPcName As String
-                Dim TgetPcHostEntry As System.Net.IPHostEntry
+                Dim TargetPcHostEntry As System.Net.IPHostEntry
                 Dim IPString As String
                 Dim SplitString() As String
                 Dim Networks() As System.Net.NetworkInformation.NetworkInterface
@@ -292,10 +292,9 @@ Public Class frmePAPRSConnectionSetting
                 Dim PCIPString As String
                 TargetPcName = System.Environment.MachineName
                 Try
-                    Dim TargetHostName As String = TargetPcName
                     ' If this lookup or any step below throws, the Catch ends the whole check and
                     ' saving goes on.
-                    TgetPcHostEntry = System.Net.Dns.GetHostEntry(TargetHostName)
+                    TargetPcHostEntry = System.Net.Dns.GetHostEntry(TargetPcName)
 
 
                     '入力されたIPアドレス形式を取得
@@ -387,7 +386,7 @@ Public Class frmePAPRSConnectionSetting
     '********************************************************************************/
     Private Function ConnectionTest() As Boolean
         'サーバに接続できるかどうか確認
-        Dim SqlCnnection As System.Data.SqlClient.SqlConnection
+        Dim ServerConnection As System.Data.SqlClient.SqlConnection
 
 
         'テキストボックスが未入力であれば抜ける
@@ -401,12 +400,12 @@ Public Class frmePAPRSConnectionSetting
         End If
 
         '▼　データベース接続（Create）
-        SqlCnnection = Connection.Create(txtServerIPAddress.Text)
+        ServerConnection = Connection.Create(txtServerIPAddress.Text)
 
         '▼　データ取得
         Dim FwkSystemInfo As New FwkSystemInfoDac
         Dim FwkSystemInfoDt As DataTable
-        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", SqlCnnection, Nothing, 0)
+        FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", ServerConnection, Nothing, 0)
         'システム情報マスタが取得できない場合
         Dim Kubun As String = "0"
         Try
@@ -441,79 +440,79 @@ Public Class frmePAPRSConnectionSetting
         End Try
 
 
-        Dim cWallPapaer As String = ""
+        Dim cWallPaper As String = ""
         Dim cFontSmoothing As String = ""
         Dim cDesktopComposition As String = ""
         Dim cFullWindowDrag As String = ""
         Dim cMenuAnimation As String = ""
         Dim cVisualStyles As String = ""
-        Dim cBitmapCash As String = ""
+        Dim cBitmapCache As String = ""
 
-        ' These values must match the patterns in RDPChekc so a saved profile reads back as the
+        ' These values must match the patterns in RDPCheck so a saved profile reads back as the
         ' same slider position. Low and standard differ only in desktop composition.
         Select Case trkKaisenSokudo.Value
 
             Case 0
                 '回線速度「低速」
-                cWallPapaer = "1"
+                cWallPaper = "1"
                 cFontSmoothing = "0"
                 cDesktopComposition = "0"
                 cFullWindowDrag = "1"
                 cMenuAnimation = "1"
                 cVisualStyles = "0"
-                cBitmapCash = "1"
+                cBitmapCache = "1"
 
             Case 1
                 '回線速度「標準」
-                cWallPapaer = "1"
+                cWallPaper = "1"
                 cFontSmoothing = "0"
                 cDesktopComposition = "1"
                 cFullWindowDrag = "1"
                 cMenuAnimation = "1"
                 cVisualStyles = "0"
-                cBitmapCash = "1"
+                cBitmapCache = "1"
 
             Case 2
                 '回線速度「高速」
-                cWallPapaer = "0"
+                cWallPaper = "0"
                 cFontSmoothing = "1"
                 cDesktopComposition = "1"
                 cFullWindowDrag = "0"
                 cMenuAnimation = "1"
                 cVisualStyles = "0"
-                cBitmapCash = "1"
+                cBitmapCache = "1"
 
         End Select
 
 
         ' The file is read and written as UTF-16.
-        Dim strFiet As String() = System.IO.File.ReadAllLines(RDPpath, System.Text.Encoding.GetEncoding("UTF-16"))
+        Dim FileLines As String() = System.IO.File.ReadAllLines(RDPpath, System.Text.Encoding.GetEncoding("UTF-16"))
         Dim OneStr As String
         Dim BackStr As String = ""
-        Dim ChecStr As String = ""
+        Dim CheckStr As String = ""
 
 
-        For Each OneStr In strFiet
+        For Each OneStr In FileLines
 
             ' Every setting here is assumed to be one character long: the key is the line minus
             ' its last character, and that character is what gets replaced. An empty line makes
             ' Remove throw.
-            ChecStr = OneStr.Remove(OneStr.Length - 1, 1)
+            CheckStr = OneStr.Remove(OneStr.Length - 1, 1)
 
-            If ChecStr = "disable wallpaper:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cWallPapaer
-            ElseIf ChecStr = "allow font smoothing:i:" Then
+            If CheckStr = "disable wallpaper:i:" Then
+                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cWallPaper
+            ElseIf CheckStr = "allow font smoothing:i:" Then
                 OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cFontSmoothing
-            ElseIf ChecStr = "allow desktop composition:i:" Then
+            ElseIf CheckStr = "allow desktop composition:i:" Then
                 OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cDesktopComposition
-            ElseIf ChecStr = "disable full window drag:i:" Then
+            ElseIf CheckStr = "disable full window drag:i:" Then
                 OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cFullWindowDrag
-            ElseIf ChecStr = "disable menu anims:i:" Then
+            ElseIf CheckStr = "disable menu anims:i:" Then
                 OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cMenuAnimation
-            ElseIf ChecStr = "disable themes:i:" Then
+            ElseIf CheckStr = "disable themes:i:" Then
                 OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cVisualStyles
-            ElseIf ChecStr = "bitmapcachepersistenable:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cBitmapCash
+            ElseIf CheckStr = "bitmapcachepersistenable:i:" Then
+                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cBitmapCache
             End If
 
             'サーバ名
@@ -541,47 +540,47 @@ Public Class frmePAPRSConnectionSetting
 
     '/********************************************************************************
 
-    '     関数名 : RDPChekc()
+    '     関数名 : RDPCheck()
     '     機能　 : 現在の回線速度を反映させる
     '     戻り　 : 0=低速　1=標準　2=高速
 
     '********************************************************************************/
-    Private Function RDPChekc(ByVal RDPpath As String) As Integer
+    Private Function RDPCheck(ByVal RDPpath As String) As Integer
 
-        Dim cWallPapaer As String = ""
+        Dim cWallPaper As String = ""
         Dim cFontSmoothing As String = ""
         Dim cDesktopComposition As String = ""
         Dim cFullWindowDrag As String = ""
         Dim cMenuAnimation As String = ""
         Dim cVisualStyles As String = ""
-        Dim cBitmapCash As String = ""
+        Dim cBitmapCache As String = ""
 
 
-        Dim strFiet As String() = System.IO.File.ReadAllLines(RDPpath, System.Text.Encoding.GetEncoding("UTF-16"))
+        Dim FileLines As String() = System.IO.File.ReadAllLines(RDPpath, System.Text.Encoding.GetEncoding("UTF-16"))
         Dim OneStr As String
-        Dim ChecStr As String = ""
+        Dim CheckStr As String = ""
 
 
-        For Each OneStr In strFiet
+        For Each OneStr In FileLines
 
             ' Same one-character value rule as RDPChange.
-            ChecStr = OneStr.Remove(OneStr.Length - 1, 1)
+            CheckStr = OneStr.Remove(OneStr.Length - 1, 1)
 
-            If ChecStr = "disable wallpaper:i:" Then
+            If CheckStr = "disable wallpaper:i:" Then
                 ' Keeps only the last character, the setting value.
-                cWallPapaer = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "allow font smoothing:i:" Then
+                cWallPaper = OneStr.Remove(0, OneStr.Length - 1)
+            ElseIf CheckStr = "allow font smoothing:i:" Then
                 cFontSmoothing = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "allow desktop composition:i:" Then
+            ElseIf CheckStr = "allow desktop composition:i:" Then
                 cDesktopComposition = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "disable full window drag:i:" Then
+            ElseIf CheckStr = "disable full window drag:i:" Then
                 cFullWindowDrag = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "disable menu anims:i:" Then
+            ElseIf CheckStr = "disable menu anims:i:" Then
                 cMenuAnimation = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "disable themes:i:" Then
+            ElseIf CheckStr = "disable themes:i:" Then
                 cVisualStyles = OneStr.Remove(0, OneStr.Length - 1)
-            ElseIf ChecStr = "bitmapcachepersistenable:i:" Then
-                cBitmapCash = OneStr.Remove(0, OneStr.Length - 1)
+            ElseIf CheckStr = "bitmapcachepersistenable:i:" Then
+                cBitmapCache = OneStr.Remove(0, OneStr.Length - 1)
             End If
 
             'サーバ名
@@ -595,7 +594,7 @@ Public Class frmePAPRSConnectionSetting
 
         Next
 
-        Select Case cWallPapaer
+        Select Case cWallPaper
             Case "1"
 
                 If cFontSmoothing = "0" And _
@@ -603,7 +602,7 @@ Public Class frmePAPRSConnectionSetting
                     cFullWindowDrag = "1" And _
                     cMenuAnimation = "1" And _
                     cVisualStyles = "0" And _
-                    cBitmapCash = "1" Then
+                    cBitmapCache = "1" Then
                     '回線速度「低速」
                     Return (0)
 
@@ -612,7 +611,7 @@ Public Class frmePAPRSConnectionSetting
                     cFullWindowDrag = "1" And _
                     cMenuAnimation = "1" And _
                     cVisualStyles = "0" And _
-                    cBitmapCash = "1" Then
+                    cBitmapCache = "1" Then
                     '回線速度「標準」
                     Return (1)
 
@@ -624,7 +623,7 @@ Public Class frmePAPRSConnectionSetting
                     cDesktopComposition = "1" And _
                     cFullWindowDrag = "0" And _
                     cVisualStyles = "0" And _
-                    cBitmapCash = "1" Then
+                    cBitmapCache = "1" Then
                     '回線速度「高速」
                     Return (2)
 
