@@ -34,13 +34,13 @@ Public Class frmServerSelect
     Private ServerTable As New DataTable()
 
     ''' <summary>
-    ''' ary1 holds every computer name found and ary2 the ones with RemoteKbn "1"; both are filled
-    ''' on the worker thread and read on the UI thread only after it ends.
+    ''' computerNames holds every computer name found and remoteServerNames the ones with RemoteKbn
+    ''' "1"; both are filled on the worker thread and read on the UI thread only after it ends.
     ''' </summary>
-    Private ary1 As New ArrayList()
-    Private ary2 As New ArrayList()
+    Private computerNames As New ArrayList()
+    Private remoteServerNames As New ArrayList()
 
-    Private flg As Boolean = False
+    Private textSet As Boolean = False
 
     Private WithEvents bgWorker As System.ComponentModel.BackgroundWorker
     Private WithEvents myProgress As frmProgress
@@ -94,7 +94,7 @@ Public Class frmServerSelect
                     For Each navComputer As DirectoryEntry In Domain.Children
                         Select Case navComputer.SchemaClassName
                             Case "Computer"
-                                ary1.Add(navComputer.Name)
+                                computerNames.Add(navComputer.Name)
                         End Select
                         navComputer.Dispose()
                     Next
@@ -106,37 +106,37 @@ Public Class frmServerSelect
 
         ' The total travels in UserState, which ProgressChanged takes as the bar maximum; with
         ' zero computers it is read as a step report instead.
-        bgWorker.ReportProgress(0, ary1.Count)
+        bgWorker.ReportProgress(0, computerNames.Count)
 
         Dim count As Integer = 0
 
-        For Each item As String In ary1
+        For Each item As String In computerNames
             ' A cancelled search stops before the next computer.
             If bgWorker.CancellationPending Then
                 Exit For
             End If
             Try
                 Dim con As SqlConnection = Connection.Create(item)
-                Dim ShukeiLogTbl As New FwkSystemInfoDac
-                Dim dt1 As DataTable
+                Dim FwkSystemInfo As New FwkSystemInfoDac
+                Dim FwkSystemInfoDt As DataTable
                 ' Any failure, whether DataSelect returns Nothing or there is no row, leaves
                 ' RemoteKbn at "0", so only a readable "1" adds the computer.
-                dt1 = ShukeiLogTbl.DataSelect("Jalnorex00", con, Nothing, 0)
+                FwkSystemInfoDt = FwkSystemInfo.DataSelect("Jalnorex00", con, Nothing, 0)
                 Dim RemoteKbn As String = "0"
                 Try
-                    RemoteKbn = dt1.Rows(0)("RemoteKbn").ToString()
+                    RemoteKbn = FwkSystemInfoDt.Rows(0)("RemoteKbn").ToString()
                 Catch ex As Exception
 
                 End Try
 
                 If RemoteKbn = "1" Then
-                    ary2.Add(item)
+                    remoteServerNames.Add(item)
                 End If
             Catch ex As Exception
 
             Finally
                 ' Because the count is taken in Finally, failed computers advance the bar too, so
-                ' it ends at exactly ary1.Count, for example 40 of 40.
+                ' it ends at exactly computerNames.Count, for example 40 of 40.
                 count = count + 1
                 bgWorker.ReportProgress(count, 0)
             End Try
@@ -152,9 +152,9 @@ Public Class frmServerSelect
         If CInt(e.UserState) <> 0 Then
             myProgress.maximum = CInt(e.UserState)
         Else
-            If Not flg Then
+            If Not textSet Then
                 myProgress.setText()
-                flg = True
+                textSet = True
             End If
         End If
         myProgress.setProgressValue(e.ProgressPercentage)
@@ -174,7 +174,7 @@ Public Class frmServerSelect
         ServerTable.Columns.Add("IPAddress", GetType(String))
         Dim newRow As DataRow = Nothing
 
-        For Each item As String In ary2
+        For Each item As String In remoteServerNames
             Try
                 Dim hostEntry As IPHostEntry = Dns.GetHostEntry(item)
                 Dim ipAddressText As String = String.Empty
@@ -233,8 +233,8 @@ Public Class frmServerSelect
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If grdServerList.Rows.Count <> 0 Then
-            Dim Ayyy As Integer = grdServerList.CurrentCellAddress.Y
-            m_ServerIPAddress = grdServerList.Rows(Ayyy).Cells(1).Value.ToString()
+            Dim rowIndex As Integer = grdServerList.CurrentCellAddress.Y
+            m_ServerIPAddress = grdServerList.Rows(rowIndex).Cells(1).Value.ToString()
         End If
         Me.Close()
     End Sub
