@@ -4,19 +4,19 @@ Public Class RegUtil
     ''' Root key under HKLM for every setting; the getters and setters join a subsection name onto
     ''' it.
     ''' </summary>
-    Private Const REGULARPATH As String = "SOFTWARE\JalnorexSoftware"
+    Private Const REGISTRYPATH As String = "SOFTWARE\JalnorexSoftware"
     ''' <summary>
     ''' Returns Nothing when the key or the value is absent, because CStr(Nothing) is Nothing.
     ''' </summary>
     Public Shared Function GetSettingString(ByVal Key As String, Optional ByVal Path As String = "") As String
         Dim Settings As RegistryKey
         ' The default Path is "", which takes the Else branch. Only an explicit Nothing opens
-        ' REGULARPATH directly.
+        ' REGISTRYPATH directly.
         If Path Is Nothing Then
             ' Opened read-only (False), so reading never creates the key.
-            Settings = Registry.LocalMachine.OpenSubKey(REGULARPATH, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH, False)
         Else
-            Settings = Registry.LocalMachine.OpenSubKey("SOFTWARE\JalnorexSoftware\" + Path, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH + "\" + Path, False)
         End If
         If Settings Is Nothing Then Return Nothing
         Dim result As String = CStr(Settings.GetValue(Key))
@@ -26,9 +26,9 @@ Public Class RegUtil
     Public Shared Function GetSettingInteger(ByVal Key As String, Optional ByVal Path As String = "") As Integer
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.OpenSubKey(REGULARPATH, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH, False)
         Else
-            Settings = Registry.LocalMachine.OpenSubKey("SOFTWARE\JalnorexSoftware\" + Path, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH + "\" + Path, False)
         End If
         If Settings Is Nothing Then Return 0
         ' A missing value gives 0. A string value that is not numeric throws InvalidCastException.
@@ -38,9 +38,9 @@ Public Class RegUtil
     Public Shared Function GetSettingBool(ByVal Key As String, Optional ByVal Path As String = "") As Boolean
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.OpenSubKey(REGULARPATH, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH, False)
         Else
-            Settings = Registry.LocalMachine.OpenSubKey("SOFTWARE\JalnorexSoftware\" + Path, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH + "\" + Path, False)
         End If
         If Settings Is Nothing Then Return False
         ' A missing value gives False. Text stored as "True" or "False" converts back.
@@ -50,9 +50,9 @@ Public Class RegUtil
     Public Shared Function GetSettingBytes(ByVal Key As String, Optional ByVal Path As String = "") As Byte()
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.OpenSubKey(REGULARPATH, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH, False)
         Else
-            Settings = Registry.LocalMachine.OpenSubKey("SOFTWARE\JalnorexSoftware\" + Path, False)
+            Settings = Registry.LocalMachine.OpenSubKey(REGISTRYPATH + "\" + Path, False)
         End If
         If Settings Is Nothing Then Return Nothing
         ' Throws if the stored value is not binary data.
@@ -64,9 +64,9 @@ Public Class RegUtil
         If Path Is Nothing Then
             ' CreateSubKey opens the key or creates it. Writing under HKLM needs administrator
             ' rights.
-            Settings = Registry.LocalMachine.CreateSubKey(REGULARPATH)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH)
         Else
-            Settings = Registry.LocalMachine.CreateSubKey("SOFTWARE\JalnorexSoftware\" + Path)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH + "\" + Path)
         End If
         Settings.SetValue(Key, setData)
         Settings.Close()
@@ -74,9 +74,9 @@ Public Class RegUtil
     Public Shared Sub SaveSettingInteger(ByVal Key As String, ByVal setData As Integer, Optional ByVal Path As String = "")
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.CreateSubKey(REGULARPATH)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH)
         Else
-            Settings = Registry.LocalMachine.CreateSubKey("SOFTWARE\JalnorexSoftware\" + Path)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH + "\" + Path)
         End If
         Settings.SetValue(Key, setData)
         Settings.Close()
@@ -84,20 +84,20 @@ Public Class RegUtil
     Public Shared Sub SaveSettingBool(ByVal Key As String, ByVal setData As Boolean, Optional ByVal Path As String = Nothing)
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.CreateSubKey(REGULARPATH)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH)
         Else
-            Settings = Registry.LocalMachine.CreateSubKey("SOFTWARE\JalnorexSoftware\" + Path)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH + "\" + Path)
         End If
         ' A Boolean is stored as the text "True" or "False", not as a number.
         Settings.SetValue(Key, setData)
         Settings.Close()
     End Sub
-    Public Shared Sub SaveSettingByts(ByVal Key As String, ByVal setData As Byte(), Optional ByVal Path As String = Nothing)
+    Public Shared Sub SaveSettingBytes(ByVal Key As String, ByVal setData As Byte(), Optional ByVal Path As String = Nothing)
         Dim Settings As RegistryKey
         If Path Is Nothing Then
-            Settings = Registry.LocalMachine.CreateSubKey(REGULARPATH)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH)
         Else
-            Settings = Registry.LocalMachine.CreateSubKey("SOFTWARE\JalnorexSoftware\" + Path)
+            Settings = Registry.LocalMachine.CreateSubKey(REGISTRYPATH + "\" + Path)
         End If
         Settings.SetValue(Key, setData)
         Settings.Close()
