@@ -28,7 +28,7 @@ Public Class frmePAPRSConnectionSetting
         Dim Ret As Integer
 
         '　＜初期レジストリ＞
-        RDPPath = RegUtil.GetSettingString("InstallPosition", "ePAPR\\InstallInfo")
+        RDPPath = RegUtil.GetSettingString("InstallPosition", "ePAPR\InstallInfo")
 
         'ファイル存在チェック
         If System.IO.File.Exists(RDPPath & "ePAPRS.rdp") Then
@@ -75,7 +75,7 @@ Public Class frmePAPRSConnectionSetting
         grpServerChange.Visible = False
 
         '顧問先であれば、検索ボタンと接続のテストは非表示にする
-        If RegUtil.GetSettingString("InstallMedia", "ePAPR\\InstallInfo") = "K" Then
+        If RegUtil.GetSettingString("InstallMedia", "ePAPR\InstallInfo") = "K" Then
             btnKensaku.Visible = False
             btnConnectionTest.Visible = False
             Me.Text = Me.Text & "　（顧問先用）"
@@ -277,7 +277,7 @@ Public Class frmePAPRSConnectionSetting
             '=====================================================================================
             '顧問先ユーザであれば接続するIPアドレスがPCのIPと一致していないかチェック
             '=====================================================================================
-            If RegUtil.GetSettingString("InstallMedia", "ePAPR\\InstallInfo") = "K" Then
+            If RegUtil.GetSettingString("InstallMedia", "ePAPR\InstallInfo") = "K" Then
                 ' For client users, the first three octets of the entered address are compared
                 ' with every IPv4 address of the PC's up interfaces; a match refuses the save.
                 Dim TargetPcName As String
