@@ -326,7 +326,7 @@ Public Class frmMiniCopyControlTool
 
         ' 変数宣言
         Dim oProcessList As Process() = Nothing
-        Dim moc As ManagementObjectSearcher = Nothing
+        Dim searcher As ManagementObjectSearcher = Nothing
         Dim collection As ManagementObjectCollection = Nothing
         Dim pid As Integer = -1
         ' GetOwner writes the owner's user name into the first slot. With only one slot, the
@@ -341,10 +341,10 @@ Public Class frmMiniCopyControlTool
             oProcessList = Process.GetProcesses()
 
             ' プロセスオブジェクト生成
-            moc = New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE Name='" & processName & ".EXE'")
+            searcher = New ManagementObjectSearcher("SELECT * FROM Win32_Process WHERE Name='" & processName & ".EXE'")
 
             ' コレクションを生成
-            collection = moc.Get()
+            collection = searcher.Get()
 
             ' A WMI entry counts only if its ProcessId also appears in the process list taken just
             ' before the query. A process that exits in between is ignored.
@@ -380,10 +380,10 @@ Public Class frmMiniCopyControlTool
 
             ' リソースの開放
             If (Not collection Is Nothing) Then collection.Dispose()
-            If (Not moc Is Nothing) Then moc.Dispose()
+            If (Not searcher Is Nothing) Then searcher.Dispose()
             oProcessList = Nothing 'リソースの開放
             collection = Nothing 'オブジェクトの開放
-            moc = Nothing 'オブジェクトの開放
+            searcher = Nothing 'オブジェクトの開放
         End Try
 
         ' 呼び出し元に返却
