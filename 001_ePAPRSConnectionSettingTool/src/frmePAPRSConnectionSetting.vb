@@ -214,15 +214,9 @@ Public Class frmePAPRSConnectionSetting
     Private Function IPcheck() As Boolean
 
         '正規表現で判定
-        Dim ret As Boolean = System.Text.RegularExpressions.Regex.IsMatch(txtServerIPAddress.Text, _
+        Return System.Text.RegularExpressions.Regex.IsMatch(txtServerIPAddress.Text, _
                                                  "^[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}$", _
                                                  System.Text.RegularExpressions.RegexOptions.ECMAScript)
-
-        If ret = True Then
-            Return True
-        Else
-            Return False
-        End If
 
     End Function
 
@@ -500,19 +494,19 @@ Public Class frmePAPRSConnectionSetting
             CheckStr = OneStr.Remove(OneStr.Length - 1, 1)
 
             If CheckStr = "disable wallpaper:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cWallPaper
+                OneStr = CheckStr & cWallPaper
             ElseIf CheckStr = "allow font smoothing:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cFontSmoothing
+                OneStr = CheckStr & cFontSmoothing
             ElseIf CheckStr = "allow desktop composition:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cDesktopComposition
+                OneStr = CheckStr & cDesktopComposition
             ElseIf CheckStr = "disable full window drag:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cFullWindowDrag
+                OneStr = CheckStr & cFullWindowDrag
             ElseIf CheckStr = "disable menu anims:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cMenuAnimation
+                OneStr = CheckStr & cMenuAnimation
             ElseIf CheckStr = "disable themes:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cVisualStyles
+                OneStr = CheckStr & cVisualStyles
             ElseIf CheckStr = "bitmapcachepersistenable:i:" Then
-                OneStr = OneStr.Remove(OneStr.Length - 1, 1) & cBitmapCache
+                OneStr = CheckStr & cBitmapCache
             End If
 
             'サーバ名
